@@ -100,7 +100,7 @@ Public Class FileIOActivity
                 If ActivityOptions.Target.Contains("%") Then ActivityOptions.Target = Me.ResolveTokensInText(executionContext, ActivityOptions.Target)
 
                 Select Case Me.ActivityOptions.Mode
-                    Case operationMode.DeleteSourceFile
+                    Case ActivityOptions.FileOption.Delete
 
                         If System.IO.File.Exists(SourceOptions.SourceFolderAndFilename) Then
                             File.Delete(SourceOptions.SourceFolderAndFilename)
@@ -110,7 +110,7 @@ Public Class FileIOActivity
                         End If
 
 
-                    Case operationMode.RenameSourceFile
+                    Case ActivityOptions.FileOption.Rename
                         Dim sourceFolder As String = System.IO.Path.GetDirectoryName(SourceOptions.SourceFolderAndFilename)
                         ' Target is a bare file name here. Invalid filename characters, including
                         ' the backslash, are stripped, so "sub\new?.pdf" becomes "subnew.pdf" and
@@ -129,7 +129,7 @@ Public Class FileIOActivity
 
                         End If
 
-                    Case operationMode.CopySourceFile
+                    Case ActivityOptions.FileOption.Copy
                         Dim destinationFolder As String = Me.ActivityOptions.Target
                         ' The copy keeps the source file name, with invalid characters removed.
                         Dim itemName As String = CreateSafeFileName(System.IO.Path.GetFileName(SourceOptions.SourceFolderAndFilename))
@@ -153,7 +153,7 @@ Public Class FileIOActivity
 
                         End If
 
-                    Case operationMode.MoveSourceFile
+                    Case ActivityOptions.FileOption.Move
                         Dim destinationFolder As String = Me.ActivityOptions.Target
                         Dim itemName As String = CreateSafeFileName(System.IO.Path.GetFileName(SourceOptions.SourceFolderAndFilename))
                         Dim newName As String = ""

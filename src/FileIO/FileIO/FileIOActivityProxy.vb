@@ -261,7 +261,7 @@ Implements Laserfiche.Workflow.ComponentModel.IWorkflowNotifyTarget
 
     Protected Overridable Sub ValidateProperty_ActivityOptions(ByVal collection As IValidationErrorCollection)
         'Destination folder must be supplied when doing copy/move
-        If ((Me.ActivityOptions.Mode = operationMode.MoveSourceFile) Or (Me.ActivityOptions.Mode = operationMode.CopySourceFile)) Then
+        If ((Me.ActivityOptions.Mode = ActivityOptions.FileOption.Move) Or (Me.ActivityOptions.Mode = ActivityOptions.FileOption.Copy)) Then
             If (String.IsNullOrEmpty(Me.ActivityOptions.Target)) Then
                 collection.AddError("A destination folder must be supplied for Copy and Move options.")
 
@@ -271,7 +271,7 @@ Implements Laserfiche.Workflow.ComponentModel.IWorkflowNotifyTarget
             End If
 
             'Name must be supplied for rename
-        ElseIf ((Me.ActivityOptions.Mode = operationMode.RenameSourceFile)) Then
+        ElseIf ((Me.ActivityOptions.Mode = ActivityOptions.FileOption.Rename)) Then
             If (String.IsNullOrEmpty(Me.ActivityOptions.Target)) Then
                 collection.AddError("A file name must be supplied for the Rename option.")
 
