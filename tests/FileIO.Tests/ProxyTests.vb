@@ -83,6 +83,7 @@ Public Class ProxyTests
     <InlineData("C:\%(Missing)\a.pdf", "Token 'Missing' cannot be resolved in 'Source Folder and Filename'.", "Token 'Missing' cannot be resolved in 'Activity Options'.")>
     <InlineData("C:\%(Entry Name)\a.pdf", Nothing, Nothing)>
     <InlineData("C:\%(Entry Name#<code>#)\a.pdf", Nothing, Nothing)>
+    <InlineData("C:\%(Entry Name)\%(Missing#x#).pdf", "Token 'Missing' cannot be resolved in 'Source Folder and Filename'.", "Token 'Missing' cannot be resolved in 'Activity Options'.")>
     Public Sub UnknownTokensAreWarnedAbout(ByVal path As String, ByVal sourceWarning As String, ByVal targetWarning As String)
         Dim proxy As FileIOActivityProxy = NewProxy(path, ActivityOptions.FileOption.Rename, path)
         Dim source As ValidationErrorCollection = proxy.Validate("SourceOptions")

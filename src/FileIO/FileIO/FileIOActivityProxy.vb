@@ -300,8 +300,9 @@ Implements Laserfiche.Workflow.ComponentModel.IWorkflowNotifyTarget
         Dim tokens As List(Of Laserfiche.Workflow.ComponentModel.Token) = Me.GetTokenService().RetrieveTokenDataFromContextActivity(Me).GetAllTokens()
         ' The first branch matches a token with a trailing code, "%(Name#code#)", and captures
         ' Name in group 1. The second matches "%(Name)" and captures Name in group 2. The earlier
-        ' branch is tried first, so the code does not end up in the captured name.
-        For Each match As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(tokenValue, "%\((.+)\#.+\#\)|%\((.+)\)")
+        ' branch is tried first, so the code does not end up in the captured name. A name holds no
+        ' ")" or "#", so each match ends with its own token.
+        For Each match As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(tokenValue, "%\(([^)#]+)\#.+?\#\)|%\(([^)#]+)\)")
 
             ' Only one group is filled per match; group 1 is empty when the second branch matched.
             Dim sTokenWithoutTokenCode As String = CStr(IIf(match.Groups(1).Length = 0, match.Groups(2).ToString(), match.Groups(1).ToString()))
